@@ -2,6 +2,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Framework
 
 
+Namespace My
 Module ArcMap
     Private s_app As IApplication
     Private s_docEvent As IDocumentEvents_Event
@@ -66,3 +67,4 @@ Module ArcMap
         End Get
     End Property
 End Module
+End Namespace

@@ -1,6 +1,7 @@
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.ADF
+Namespace My
 Module ThisAddIn
 
     Friend ReadOnly Property Name() As String
@@ -88,3 +89,4 @@ Module ThisAddIn
 
     End Class
 End Module
+End Namespace
