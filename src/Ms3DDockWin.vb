@@ -365,8 +365,8 @@ Public Class Ms3DDockWin
                 cboTo.Text = zUnit.Name
             End If
             ' The factor converts X/Y units into Z units. Example: X/Y in feet (0.3048 m) and Z in
-            ' meters (1 m) gives 1 / 0.3048 ≈ 3.2808. Without a Z unit it is 1.
-            Dim f As Double = factor / xyUnit.MetersPerUnit
+            ' meters (1 m) gives 0.3048 / 1 = 0.3048. Without a Z unit it is 1.
+            Dim f As Double = xyUnit.MetersPerUnit / factor
             tbxFactor.Text = f.ToString()
 
         ElseIf TypeOf pProjCoord Is IGeographicCoordinateSystem2 Then
