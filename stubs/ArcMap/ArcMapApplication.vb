@@ -32,9 +32,10 @@ Public Class ArcMapApplication
     ''' with this application, creates its extensions and registers its buttons and windows.</summary>
     Public Sub LoadAddIn(ByVal libraryPath As String)
         Dim ns As XNamespace = "http://schemas.esri.com/Desktop/AddIns"
-        Dim config As XDocument = XDocument.Load(Path.Combine(Path.GetDirectoryName(Path.GetFullPath(libraryPath)), "Config.esriaddinx"))
+        Dim folder As String = Path.GetDirectoryName(Path.GetFullPath(libraryPath))
+        Dim config As XDocument = XDocument.Load(Path.Combine(folder, "Config.esriaddinx"))
         For Each addIn As XElement In config.Root.Elements(ns + "AddIn")
-            Dim library As Assembly = Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(Path.GetFullPath(libraryPath)), addIn.@library))
+            Dim library As Assembly = Assembly.LoadFrom(Path.Combine(folder, addIn.@library))
             Dim startup As Type = library.GetTypes().First(Function(t) t.IsDefined(GetType(StartupObjectAttribute), False))
             StartupObject = Activator.CreateInstance(startup)
             StartupObject.HostInitialize(Me)

@@ -80,8 +80,6 @@ Namespace ESRI.ArcGIS.Desktop.AddIns
     End Class
 
     Public MustInherit Class DockableWindow
-        Implements IDisposable
-
         ''' <summary>The application, handed in by the host before OnCreateChild.</summary>
         Public Property Hook As Object
 
@@ -95,9 +93,5 @@ Namespace ESRI.ArcGIS.Desktop.AddIns
         Public Function HostCreateChild() As IntPtr
             Return OnCreateChild()
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Dispose(True)
-        End Sub
     End Class
 End Namespace

@@ -28,7 +28,6 @@ Namespace ESRI.ArcGIS.Framework
     End Interface
 
     Public Enum esriProgressAnimationTypes
-        esriProgressSpiral = 0
         esriDownloadFile = 1
     End Enum
 

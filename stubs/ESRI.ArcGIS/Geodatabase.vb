@@ -10,7 +10,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Enum
 
     Public Enum esriWorkspacePropertyGroupType
-        esriWorkspacePropertyGroup = 0
         esriWorkspaceAccessProperties = 1
     End Enum
 
@@ -20,8 +19,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Enum
 
     Public Enum esriSelectionType
-        esriSelectionTypeIDSet = 1
-        esriSelectionTypeSnapshot = 2
         esriSelectionTypeHybrid = 3
     End Enum
 

@@ -4,7 +4,6 @@ Imports ESRI.ArcGIS.esriSystem
 Namespace ESRI.ArcGIS.Geometry
 
     Public Enum esriGeometryType
-        esriGeometryNull = 0
         esriGeometryPoint = 1
         esriGeometryPolyline = 3
     End Enum
