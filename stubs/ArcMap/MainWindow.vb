@@ -1,5 +1,6 @@
 ' Stands in for ArcMap's main window: a toolbar with the add-in's buttons, a check box for each
-' extension, Add Data and the data frames; a text view of the focus map; a status bar.
+' extension, Add Data, the data frames and the editor's versioning option; a text view of the
+' focus map; a status bar.
 Imports System.IO
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.Desktop.AddIns
@@ -22,7 +23,12 @@ Public Class MainWindow
         Dim addData As New System.Windows.Forms.Button With {.Text = "Add Data...", .AutoSize = True}
         AddHandler addData.Click, AddressOf AddData_Click
         AddHandler DataFrames.SelectedIndexChanged, Sub() If DataFrames.SelectedIndex >= 0 Then m_app.SetFocusMap(m_app.MxDocument.Maps(DataFrames.SelectedIndex))
-        Toolbar.Controls.AddRange(New Control() {addData, DataFrames})
+        ' ArcMap's Editor Options, Versioning tab.
+        Dim versioned As New CheckBox With {.Text = "Edit a version of the database with the ability to undo and redo", .AutoSize = True,
+            .Checked = m_app.Editor.MultiuserEditSessionMode = ESRI.ArcGIS.Editor.esriMultiuserEditSessionMode.esriMESMVersioned}
+        AddHandler versioned.CheckedChanged, Sub() m_app.Editor.MultiuserEditSessionMode = If(versioned.Checked,
+            ESRI.ArcGIS.Editor.esriMultiuserEditSessionMode.esriMESMVersioned, ESRI.ArcGIS.Editor.esriMultiuserEditSessionMode.esriMESMNonVersioned)
+        Toolbar.Controls.AddRange(New Control() {addData, DataFrames, versioned})
         Dim statusStrip As New StatusStrip
         statusStrip.Items.Add(Status)
         Controls.AddRange(New Control() {View, Toolbar, statusStrip})
