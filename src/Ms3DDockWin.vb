@@ -133,6 +133,7 @@ Public Class Ms3DDockWin
     ''' </summary>
     Private Sub ToLinearUnits()
         'Linear Units Calculator
+        cboTo.Items.Clear()
         Dim pSRF3 As ISpatialReferenceFactory3 = New SpatialReferenceEnvironmentClass()
         s_unitSet = pSRF3.CreatePredefinedLinearUnits
         s_unitSet.Reset()
@@ -148,6 +149,7 @@ Public Class Ms3DDockWin
 
     Private Sub ToAngularUnits()
         'Angular Units Calculator
+        cboTo.Items.Clear()
         Dim pSRF3 As ISpatialReferenceFactory3 = New SpatialReferenceEnvironmentClass()
         s_unitSet = pSRF3.CreatePredefinedAngularUnits
         s_unitSet.Reset()

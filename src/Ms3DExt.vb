@@ -68,7 +68,7 @@ Partial Public Class Ms3DExt
             ' Get the current Windows user.
             Dim currentUser As WindowsIdentity = WindowsIdentity.GetCurrent()
             ' Both explicit and inherited rules are read as SIDs, so they can be compared with the
-            ' current user's SID. Rules granted only through a group are never matched.
+            ' current user's SID and the SIDs of the user's groups.
             Dim rules As AuthorizationRuleCollection = dir.GetAccessControl().GetAccessRules(True, True, GetType(SecurityIdentifier))
 
             Dim allowWrite As Boolean = False
@@ -78,8 +78,8 @@ Partial Public Class Ms3DExt
             Dim rule As FileSystemAccessRule
             For i As Integer = 0 To rules.Count - 1
                 rule = rules.Item(i)
-                ' Find the current user's entry.
-                If currentUser.User.Equals(rule.IdentityReference) Then
+                ' Find the entries of the current user and of the user's groups.
+                If currentUser.User.Equals(rule.IdentityReference) OrElse currentUser.Groups.Contains(rule.IdentityReference) Then
 
                     ' Check Access control
                     If rule.AccessControlType.Equals(AccessControlType.Deny) Then
@@ -132,8 +132,8 @@ Partial Public Class Ms3DExt
             Dim IsUpdateable As Boolean = False
             If pWSP.IsSupported Then IsUpdateable = CBool(pWSP.PropertyValue)
 
-            ' Writable only when the user's own allow rule exists, no deny rule covers Write, and
-            ' the workspace is updateable and not view-only.
+            ' Writable only when an allow rule for the user or one of the user's groups exists, no deny
+            ' rule covers Write, and the workspace is updateable and not view-only.
             If allowWrite And Not denyWrite And Not IsViewOnly And IsUpdateable Then
                 Return True
             End If
@@ -321,8 +321,8 @@ Partial Public Class Ms3DExt
                         pGeomDef = pField.GeometryDef
                         hasM = pGeomDef.HasM
                         hasZ = pGeomDef.HasZ
-                        ' Returns True on the first qualifying layer. Outside M3D mode this check
-                        ' still requires both M and Z.
+                        ' Returns True on the first qualifying layer, with the same rules as the
+                        ' dock window's list: outside M3D mode a layer needs only M.
                         If Ms3DDockWin.M3D Then
                             If hasM And hasZ Then
                                 Dim pGeoDS As IGeoDataset = TryCast(pFC, IGeoDataset)
@@ -335,7 +335,7 @@ Partial Public Class Ms3DExt
                                 End If
                             End If
                         Else
-                            If hasM And hasZ Then
+                            If hasM Then
                                 Dim pDS As IDataset = TryCast(pFC, IDataset)
                                 If (CanWriteTo(pDS)) Then
                                     Return True
@@ -523,6 +523,7 @@ Partial Public Class Ms3DExt
                               Optional ByVal Ignore_Gaps As Boolean = True, _
                               Optional ByVal With_Dir As Boolean = True, _
                               Optional ByVal b3D As Boolean = True)
+        Dim pProgDlg As IProgressDialog2 = Nothing
         Try
             ' First get the editor object if not already referenced
             If m_Editor Is Nothing Then
@@ -724,7 +725,7 @@ Partial Public Class Ms3DExt
                     .StepValue = 1
                     .Message = "Remeasure Progress: 0% - 0 Features"
                 End With
-                Dim pProgDlg As IProgressDialog2 = pStepProgress
+                pProgDlg = pStepProgress
                 With pProgDlg
                     .CancelEnabled = True
                     If Selected_Only Then
@@ -893,7 +894,7 @@ Partial Public Class Ms3DExt
                     End If
                     pStatusBar.Message(0) = featCount.ToString & " " + "Polylines Remeasured."
                     ' Cancel aborts the edit operation, which rolls back every feature stored so
-                    ' far in this run, not just the current one.
+                    ' far in this run, not just the current one; there is then no operation to stop.
                     [continue] = TrkCancel.Continue
                     If Not [continue] Then
                         m_Editor.AbortOperation()
@@ -911,7 +912,7 @@ Partial Public Class Ms3DExt
                 Else
                     OpName = "2" & OpName
                 End If
-                m_Editor.StopOperation(OpName)
+                If [continue] Then m_Editor.StopOperation(OpName)
             End Using '' end of comreleaser
 
         Catch COMex As System.Runtime.InteropServices.COMException
@@ -930,12 +931,14 @@ Partial Public Class Ms3DExt
             End Select
             Exit Sub
         Catch ex As Exception
-            ' Other exceptions exit silently; the Finally block still restores the cursor and
-            ' aborts any open operation.
+            ' Other exceptions are shown; the Finally block still restores the cursor and aborts
+            ' any open operation, so nothing of this run is kept.
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Encountered")
             Exit Sub
         Finally
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Try
+                If pProgDlg IsNot Nothing Then pProgDlg.HideDialog()
                 Dim pWorkspaceEdit As IWorkspaceEdit2 = m_Editor.EditWorkspace
                 If pWorkspaceEdit IsNot Nothing Then
                     ' Any operation still open when control leaves, such as after an exception

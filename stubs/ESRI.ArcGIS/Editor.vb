@@ -73,7 +73,7 @@ Namespace ESRI.ArcGIS.Editor
         End Sub
 
         Public Sub StopOperation(ByVal menuText As String) Implements IEditor3.StopOperation
-            If Not m_workspace.IsInEditOperation Then Return
+            If Not m_workspace.IsInEditOperation Then Throw New System.Runtime.InteropServices.COMException("No edit operation is open.", &H8000FFFF)
             m_workspace.IsInEditOperation = False
             Operations.Add(menuText)
             _HasEdits = True

@@ -47,12 +47,18 @@ Public Class RemeasureTests
     Public Sub CancelPutsBackEveryFeatureOfTheRun()
         Host.Load({"workspace w remote 15", "layer ZM w polyline ZM projected Meter Meter versioned"}.Concat(
                   Enumerable.Range(1, 400).Select(Function(i) "feature " & i & " selected 0 0 0 0, 3 4 0 0")).ToArray())
+        Dim zm As FeatureClass = Host.Layer("ZM").FeatureClass
+        Host.App.Editor.StartEditing(zm.Workspace)
+        Host.App.Editor.StartOperation()
+        zm.Table.Rows(0)("SHAPE").Parts(0)(0).M = 7
+        Host.App.Editor.StopOperation("Edit")
         Using dialogs As New Dialogs("Cancel")
             Host.Find("btnApply").PerformClick()
             Assert.Equal({"Remeasuring..."}, dialogs.Messages)
         End Using
         Assert.NotEqual("400 Polylines Remeasured.", Host.App.MainWindow.Status.Text)
-        Assert.All(Enumerable.Range(1, 400), Sub(i) Assert.Equal("0 0", Host.Ms("ZM", i)))
+        Assert.Equal("7 0", Host.Ms("ZM", 1))
+        Assert.All(Enumerable.Range(2, 399), Sub(i) Assert.Equal("0 0", Host.Ms("ZM", i)))
     End Sub
 
     <Theory>

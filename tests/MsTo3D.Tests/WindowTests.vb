@@ -64,11 +64,15 @@ Public Class WindowTests
 
     <Fact>
     Public Sub GeographicLayerFillsAngularUnits()
-        Host.Load("workspace w remote 15", "layer Geo w polyline M geographic Degree")
+        Host.Load("workspace w remote 15", "layer Geo w polyline M geographic Degree", "layer Feet w polyline M projected Foot Meter")
         Host.Find("rb2D").Checked = True
+        Host.Find("cboLayers").SelectedIndex = 1
+        Host.Find("cboLayers").SelectedIndex = 0
         Assert.Equal({"Degree", "Degree", "1"}, {Host.Find("tbxFromUnits").Text, Host.Find("cboTo").Text, Host.Find("tbxFactor").Text})
 
         Dim units As ComboBox = Host.Find("cboTo")
+        Assert.DoesNotContain("Foot", units.Items.Cast(Of String)())
+        Assert.Equal(units.Items.Cast(Of String)().Distinct(), units.Items.Cast(Of String)())
         units.SelectedIndex = units.FindStringExact("Radian")
         Assert.Equal(Math.PI / 180, CDbl(Host.Find("tbxFactor").Text), 10)
     End Sub
