@@ -145,7 +145,7 @@ Partial Public Class Ms3DExt
 
     Private Sub UpdateMs3DDockWin()
         If Ms3DDockWin.Exists = False Then Return
-        Dim pD As IFeatureLayer
+        Dim pFLayer As IFeatureLayer
         Dim uid As UID = New UIDClass
         uid.Value = "{40A9E885-5533-11d0-98BE-00805F7CED21}"
 
@@ -158,7 +158,7 @@ Partial Public Class Ms3DExt
             Dim enumLayer As IEnumLayer = m_map.Layers(uid, True)
             enumLayer.Reset()
 
-            Dim other As ILayer = enumLayer.Next
+            Dim pLayer As ILayer = enumLayer.Next
             Dim pFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
             Dim pField As ESRI.ArcGIS.Geodatabase.IField
             Dim intFieldIndex As Integer = -1
@@ -167,11 +167,11 @@ Partial Public Class Ms3DExt
             Dim hasZ As Boolean = False
             pField = Nothing : pGeomDef = Nothing
 
-            Do Until (other Is Nothing)
-                If TypeOf (other) Is IFeatureLayer Then
-                    pD = TryCast(other, IFeatureLayer)
-                    If pD Is Nothing = False Then
-                        pFC = pD.FeatureClass
+            Do Until (pLayer Is Nothing)
+                If TypeOf (pLayer) Is IFeatureLayer Then
+                    pFLayer = TryCast(pLayer, IFeatureLayer)
+                    If pFLayer Is Nothing = False Then
+                        pFC = pFLayer.FeatureClass
                         If pFC Is Nothing = False Then
                             If (Not TypeOf pFC Is IRouteEventSource) AndAlso pFC.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline Then
                                 intFieldIndex = pFC.Fields.FindField(pFC.ShapeFieldName)
@@ -190,7 +190,7 @@ Partial Public Class Ms3DExt
                                             If TypeOf pRefs Is IProjectedCoordinateSystem5 Then
                                                 Dim pDS As IDataset = TryCast(pFC, IDataset)
                                                 If (CanWriteTo(pDS)) Then
-                                                    Ms3DDockWin.AddLayerItem(pD.Name, pD)
+                                                    Ms3DDockWin.AddLayerItem(pFLayer.Name, pFLayer)
                                                 End If
                                             End If
                                         End If
@@ -198,7 +198,7 @@ Partial Public Class Ms3DExt
                                         If hasM Then
                                             Dim pDS As IDataset = TryCast(pFC, IDataset)
                                             If (CanWriteTo(pDS)) Then
-                                                Ms3DDockWin.AddLayerItem(pD.Name, pD)
+                                                Ms3DDockWin.AddLayerItem(pFLayer.Name, pFLayer)
                                             End If
                                         End If
                                     End If
@@ -207,7 +207,7 @@ Partial Public Class Ms3DExt
                         End If
                     End If
                 End If
-                other = enumLayer.Next
+                pLayer = enumLayer.Next
             Loop
 
         Catch ex As Exception
@@ -225,7 +225,7 @@ Partial Public Class Ms3DExt
 
     Private Function getMyLayerByName(ByVal strName As String) As ILayer
         If Ms3DDockWin.Exists = False Then Return Nothing
-        Dim pD As IFeatureLayer
+        Dim pFLayer As IFeatureLayer
         Dim uid As UID = New UIDClass
         uid.Value = "{40A9E885-5533-11d0-98BE-00805F7CED21}"
 
@@ -233,7 +233,7 @@ Partial Public Class Ms3DExt
             Dim enumLayer As IEnumLayer = m_map.Layers(uid, True)
             enumLayer.Reset()
 
-            Dim other As ILayer = enumLayer.Next
+            Dim pLayer As ILayer = enumLayer.Next
             Dim pFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
             Dim pField As ESRI.ArcGIS.Geodatabase.IField
             Dim intFieldIndex As Integer = -1
@@ -242,11 +242,11 @@ Partial Public Class Ms3DExt
             Dim hasZ As Boolean = False
             pField = Nothing : pGeomDef = Nothing
 
-            Do Until (other Is Nothing)
-                If TypeOf (other) Is IFeatureLayer Then
-                    pD = TryCast(other, IFeatureLayer)
-                    If pD Is Nothing = False Then
-                        pFC = pD.FeatureClass
+            Do Until (pLayer Is Nothing)
+                If TypeOf (pLayer) Is IFeatureLayer Then
+                    pFLayer = TryCast(pLayer, IFeatureLayer)
+                    If pFLayer Is Nothing = False Then
+                        pFC = pFLayer.FeatureClass
                         If pFC Is Nothing = False Then
                             If (Not TypeOf pFC Is IRouteEventSource) AndAlso pFC.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline Then
                                 intFieldIndex = pFC.Fields.FindField(pFC.ShapeFieldName)
@@ -264,16 +264,16 @@ Partial Public Class Ms3DExt
                                                 ' This uses the same filter as the dock window list
                                                 ' but without the write check. The first layer in
                                                 ' enumeration order with a matching name wins.
-                                                If other.Name = strName Then
-                                                    Return other
+                                                If pLayer.Name = strName Then
+                                                    Return pLayer
                                                 End If
                                             End If
                                         End If
                                     Else
                                         If hasM Then
                                             Dim pDS As IDataset = TryCast(pFC, IDataset)
-                                            If other.Name = strName Then
-                                                Return other
+                                            If pLayer.Name = strName Then
+                                                Return pLayer
                                             End If
                                         End If
                                     End If
@@ -282,7 +282,7 @@ Partial Public Class Ms3DExt
                         End If
                     End If
                 End If
-                other = enumLayer.Next
+                pLayer = enumLayer.Next
             Loop
             Return Nothing
         Catch ex As Exception
@@ -294,7 +294,7 @@ Partial Public Class Ms3DExt
         Dim pMap As IMap = My.ArcMap.Document.FocusMap
         If pMap.LayerCount = 0 Then Return False
 
-        Dim pD As IFeatureLayer
+        Dim pFLayer As IFeatureLayer
         Dim uid As UID = New UIDClass
         uid.Value = "{40A9E885-5533-11d0-98BE-00805F7CED21}"
 
@@ -302,7 +302,7 @@ Partial Public Class Ms3DExt
         enumLayer = pMap.Layers(uid, True)
         Dim pFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
         ' A layer that is not an IFeatureLayer yields Nothing here and ends the scan.
-        pD = TryCast(enumLayer.Next, IFeatureLayer)
+        pFLayer = TryCast(enumLayer.Next, IFeatureLayer)
 
         Dim pField As ESRI.ArcGIS.Geodatabase.IField
         Dim intFieldIndex As Integer = -1
@@ -311,8 +311,8 @@ Partial Public Class Ms3DExt
         Dim hasZ As Boolean = False
         pField = Nothing : pGeomDef = Nothing
 
-        Do Until (pD Is Nothing)
-            pFC = pD.FeatureClass
+        Do Until (pFLayer Is Nothing)
+            pFC = pFLayer.FeatureClass
             If pFC Is Nothing = False Then
                 If (Not TypeOf pFC Is IRouteEventSource) AndAlso pFC.ShapeType = esriGeometryType.esriGeometryPolyline Then
                     intFieldIndex = pFC.Fields.FindField(pFC.ShapeFieldName)
@@ -345,7 +345,7 @@ Partial Public Class Ms3DExt
                     End If
                 End If
             End If
-            pD = TryCast(enumLayer.Next, IFeatureLayer)
+            pFLayer = TryCast(enumLayer.Next, IFeatureLayer)
         Loop
         Return False
     End Function
