@@ -322,13 +322,13 @@ Public Class Ms3DDockWin
         If featureLayer Is Nothing Then Exit Sub
         Dim fc As IFeatureClass = featureLayer.FeatureClass
         Dim ds As IGeoDataset = TryCast(fc, IGeoDataset)
-        Dim pProjCoord As ISpatialReference = ds.SpatialReference
+        Dim pRefs As ISpatialReference = ds.SpatialReference
         Dim factor As Double
 
         ' Projected data uses linear units, geographic data uses angular units. Any other spatial
         ' reference leaves the From, To and Factor boxes unchanged.
-        If TypeOf pProjCoord Is IProjectedCoordinateSystem5 Then
-            Dim pProjectedCoordinateSystem As IProjectedCoordinateSystem5 = TryCast(pProjCoord, IProjectedCoordinateSystem5)
+        If TypeOf pRefs Is IProjectedCoordinateSystem5 Then
+            Dim pProjectedCoordinateSystem As IProjectedCoordinateSystem5 = TryCast(pRefs, IProjectedCoordinateSystem5)
             ToLinearUnits()
             Dim xyUnit As ILinearUnit = pProjectedCoordinateSystem.CoordinateUnit
             Dim zUnit As ILinearUnit = pProjectedCoordinateSystem.ZCoordinateUnit
@@ -371,8 +371,8 @@ Public Class Ms3DDockWin
             Dim f As Double = xyUnit.MetersPerUnit / factor
             tbxFactor.Text = f.ToString()
 
-        ElseIf TypeOf pProjCoord Is IGeographicCoordinateSystem2 Then
-            Dim pGeographicCoordinateSystem As IGeographicCoordinateSystem2 = TryCast(pProjCoord, IGeographicCoordinateSystem2)
+        ElseIf TypeOf pRefs Is IGeographicCoordinateSystem2 Then
+            Dim pGeographicCoordinateSystem As IGeographicCoordinateSystem2 = TryCast(pRefs, IGeographicCoordinateSystem2)
             ToAngularUnits()
             Dim xyUnit As IAngularUnit = pGeographicCoordinateSystem.CoordinateUnit
 

@@ -54,8 +54,8 @@ Partial Public Class Ms3DExt
         If pWS Is Nothing Then Return False
 
         If pWS.Type = esriWorkspaceType.esriRemoteDatabaseWorkspace Then
-            Dim pFC As IFeatureClassName = pDataset.FullName
-            Dim pPriv As ISQLPrivilege = pFC
+            Dim pFCName As IFeatureClassName = pDataset.FullName
+            Dim pPriv As ISQLPrivilege = pFCName
             ' All four low privilege bits must be set on the class name; a grant that lacks any
             ' one of them makes the whole check fall through to False.
             If (pPriv.SQLPrivileges And 15) = 15 Then
@@ -599,12 +599,12 @@ Partial Public Class Ms3DExt
             If m_Editor.EditState() = esriEditState.esriStateNotEditing Then
                 m_Editor.StartEditing(pWorkSpace)
             ElseIf m_Editor.EditWorkspace IsNot pWorkSpace Then
-                Dim noerror As MsgBoxResult = MsgBox("You are editing a workspace that does not include the target Layer!" + vbCrLf _
+                Dim switchSession As MsgBoxResult = MsgBox("You are editing a workspace that does not include the target Layer!" + vbCrLf _
                                                + "Only your Traget Features will remain selected if you stop this edit session" + vbCrLf _
                                                + "Would you like to stop this edit session and begin a new one on the feature workspace?", _
                                                MsgBoxStyle.YesNo, _
                                                "Editing Another Workspace!")
-                If noerror = MsgBoxResult.Yes Then
+                If switchSession = MsgBoxResult.Yes Then
                     If m_Editor.HasEdits Then
                         Dim pResp As MsgBoxResult = MsgBox("There are unsaved edits!" + vbCrLf _
                                + "Would you like to save the current edits before beginning a new edit session?" + vbCrLf _
