@@ -484,13 +484,13 @@ Public Class Ms3DDockWin
         Dim errorMsg As String = "Invalid Multiplier Number!"
         Dim result As Double = 0
         If tbxMultiply.Text = "" Then
-            tbxMultiply.Text = CStr(1)
+            tbxMultiply.Text = "1"
         End If
         If Not Double.TryParse(tbxMultiply.Text, result) Then
-            tbxMultiply.Text = CStr(1)
+            tbxMultiply.Text = "1"
         Else
             If result = 0 Then
-                tbxMultiply.Text = CStr(1)
+                tbxMultiply.Text = "1"
             End If
         End If
     End Sub
@@ -508,10 +508,10 @@ Public Class Ms3DDockWin
         Dim errorMsg As String = "Invalid Offset Number!"
         Dim result As Double = 0
         If tbxOffset.Text = "" Then
-            tbxOffset.Text = CStr(0)
+            tbxOffset.Text = "0"
         End If
         If Not Double.TryParse(tbxOffset.Text, result) Then
-            tbxOffset.Text = CStr(0)
+            tbxOffset.Text = "0"
         End If
     End Sub
 

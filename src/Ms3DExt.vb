@@ -219,8 +219,7 @@ Partial Public Class Ms3DExt
     Friend Shared Function GetLayerByName(ByVal strname As String) As ILayer
         If s_extension Is Nothing Then GetExtension()
         If s_extension Is Nothing Then Return Nothing
-        Dim pLayer As ILayer = s_extension.getMyLayerByName(strname)
-        Return pLayer
+        Return s_extension.getMyLayerByName(strname)
     End Function
 
     Private Function getMyLayerByName(ByVal strName As String) As ILayer
@@ -648,7 +647,7 @@ Partial Public Class Ms3DExt
                     Exit Sub
                 End If
                 Dim pGeogCoord As IGeographicCoordinateSystem2 = TryCast(pRefs, IGeographicCoordinateSystem2)
-                Dim pAngUnit As IAngularUnit = TryCast(pGeogCoord.CoordinateUnit, IAngularUnit)
+                Dim pAngUnit As IAngularUnit = pGeogCoord.CoordinateUnit
                 If pAngUnit Is Nothing Then
                     MsgBox("X/Y Units are not defined")
                     Exit Sub
@@ -658,8 +657,8 @@ Partial Public Class Ms3DExt
                 End If
             Else
                 Dim pProjCoord As IProjectedCoordinateSystem5 = TryCast(pRefs, IProjectedCoordinateSystem5)
-                Dim xy_LenUnit As ILinearUnit = TryCast(pProjCoord.CoordinateUnit, ILinearUnit)
-                Dim z_LenUnit As ILinearUnit = TryCast(pProjCoord.ZCoordinateUnit, ILinearUnit)
+                Dim xy_LenUnit As ILinearUnit = pProjCoord.CoordinateUnit
+                Dim z_LenUnit As ILinearUnit = pProjCoord.ZCoordinateUnit
                 If xy_LenUnit Is Nothing Then
                     MsgBox("X/Y Units are not defined")
                     Exit Sub
