@@ -47,13 +47,14 @@ Namespace ESRI.ArcGIS.Framework
         Implements IProgressDialogFactory
 
         Public Function Create(ByVal trackCancel As ITrackCancel, ByVal hWnd As Integer) As IStepProgressor Implements IProgressDialogFactory.Create
-            Dim dialog As New ProgressDialog(trackCancel)
+            Dim dialog As New ProgressDialog(trackCancel, Control.FromHandle(New IntPtr(hWnd)))
             dialog.Show()
             Return dialog
         End Function
     End Class
 
-    ''' <summary>A small modeless window with the title, description, message and a Cancel button.</summary>
+    ''' <summary>A small modeless window with the title, description, message and a Cancel button.
+    ''' While it is shown, the host window takes no input, as in ArcMap during a run.</summary>
     Friend Class ProgressDialog
         Inherits Form
         Implements IStepProgressor, IProgressDialog2
@@ -61,8 +62,11 @@ Namespace ESRI.ArcGIS.Framework
         Private ReadOnly m_description As New Label With {.Dock = DockStyle.Top, .AutoSize = True}
         Private ReadOnly m_message As New Label With {.Dock = DockStyle.Top, .AutoSize = True}
         Private ReadOnly m_cancel As New Button With {.Text = "Cancel", .Dock = DockStyle.Bottom, .Visible = False}
+        Private ReadOnly m_host As Control
 
-        Public Sub New(ByVal trackCancel As ITrackCancel)
+        Public Sub New(ByVal trackCancel As ITrackCancel, ByVal host As Control)
+            m_host = host
+            If host IsNot Nothing Then host.Enabled = False
             Width = 420 : Height = 180
             FormBorderStyle = FormBorderStyle.FixedDialog
             Controls.AddRange(New Control() {m_message, m_description, m_cancel})
@@ -111,6 +115,7 @@ Namespace ESRI.ArcGIS.Framework
         End Property
 
         Public Sub HideDialog() Implements IProgressDialog2.HideDialog
+            If m_host IsNot Nothing Then m_host.Enabled = True
             Close()
         End Sub
     End Class
