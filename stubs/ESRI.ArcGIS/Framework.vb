@@ -66,7 +66,7 @@ Namespace ESRI.ArcGIS.Framework
 
         Public Sub New(ByVal trackCancel As ITrackCancel, ByVal host As Control)
             m_host = host
-            If host IsNot Nothing Then host.Enabled = False
+            host.Enabled = False
             Width = 420 : Height = 180
             FormBorderStyle = FormBorderStyle.FixedDialog
             Controls.AddRange(New Control() {m_message, m_description, m_cancel})
@@ -115,7 +115,7 @@ Namespace ESRI.ArcGIS.Framework
         End Property
 
         Public Sub HideDialog() Implements IProgressDialog2.HideDialog
-            If m_host IsNot Nothing Then m_host.Enabled = True
+            m_host.Enabled = True
             Close()
         End Sub
     End Class
